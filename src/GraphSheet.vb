@@ -54,7 +54,7 @@ Public Class GraphSheet
 
         ' Example: width 176, MarginX 0, range 0 to 3 in steps of 1 gives 58.67 px per unit, so x
         ' = 2 lands at 117.3.
-        Points(UBound(Points)).X = (x / Xscale_units * Xaxis_scale) + MarginX
+        Points(UBound(Points)).X = ((x - Xscale_Min) / Xscale_units * Xaxis_scale) + MarginX
         ' Y is measured down from Yscale_Max, so y = Yscale_Max maps to the top edge and larger
         ' values sit higher.
         Points(UBound(Points)).Y = (CDbl(Yscale_Max - y) / Yscale_units) * CDbl(Yaxis_scale)
@@ -72,11 +72,12 @@ Public Class GraphSheet
                 initializeGraphSheet()
             End If
             Dim xx As Single, yy As Single
-            xx = (x / Xscale_units * Xaxis_scale) + MarginX
+            xx = ((x - Xscale_Min) / Xscale_units * Xaxis_scale) + MarginX
             yy = (CDbl(Yscale_Max - y) / Yscale_units) * CDbl(Yaxis_scale)
             xx = xx - pointSize / 2
             yy = yy - pointSize / 2
-            oG.FillEllipse(New System.Drawing.SolidBrush(color), xx, yy, pointSize, pointSize)
+            oSolidBrush.Color = color
+            oG.FillEllipse(oSolidBrush, xx, yy, pointSize, pointSize)
             Me.Invalidate()
         Catch ex As Exception
             Return False
@@ -90,12 +91,13 @@ Public Class GraphSheet
                 initializeGraphSheet()
             End If
             Dim xx As Single, yy As Single
+            oPen.Color = color : oSolidBrush.Color = color
             If PlotType = PlotType.Curve Then
                 ' Points is Nothing until AddPoint has run; the resulting exception is caught and
                 ' False returned.
-                oG.DrawCurve(New System.Drawing.Pen(color), Points)
+                oG.DrawCurve(oPen, Points)
             Else
-                oG.DrawLines(New System.Drawing.Pen(color), Points)
+                oG.DrawLines(oPen, Points)
             End If
 
             If bMarkPoints Then
@@ -104,7 +106,7 @@ Public Class GraphSheet
                     yy = pt.Y
                     xx = xx - 2
                     yy = yy - 2
-                    oG.FillEllipse(New System.Drawing.SolidBrush(color), xx, yy, 4, 4)
+                    oG.FillEllipse(oSolidBrush, xx, yy, 4, 4)
                 Next
             End If
 
@@ -121,6 +123,7 @@ Public Class GraphSheet
         Try
             ' The bitmap is sized to the control when this runs and is not resized later.
             oGraph = New Bitmap(Me.Width, Me.Height, System.Drawing.Imaging.PixelFormat.Format32bppArgb)
+            If Not IsNothing(oG) Then oG.Dispose()
             oG = System.Drawing.Graphics.FromImage(oGraph)
             oPen = New System.Drawing.Pen(System.Drawing.Color.Black)
             oFont = New System.Drawing.Font("Verdana", 7, System.Drawing.FontStyle.Regular)
@@ -147,20 +150,20 @@ Public Class GraphSheet
             If showGridLines Then
                 ' Lines start at i = 1, so none is drawn at the origin.
                 For i = 1 To XPoints
-                    oG.DrawLine(New Pen(Color.LightPink), (i * Xaxis_scale) + MarginX, pictureMain.Height - MarginY, (i * Xaxis_scale) + MarginX, 0)
+                    oG.DrawLine(Pens.LightPink, (i * Xaxis_scale) + MarginX, pictureMain.Height - MarginY, (i * Xaxis_scale) + MarginX, 0)
                     xx = (i * Xaxis_scale) + MarginX
                     yy = pictureMain.Height - MarginY - 20
                     If displayXUnits Then
-                        oG.DrawString(i * Xscale_units, New Font("Verdana", fontSize, FontStyle.Regular), New SolidBrush(Color.Black), xx, yy)
+                        oG.DrawString(Xscale_Min + (i * Xscale_units), New Font("Verdana", fontSize, FontStyle.Regular), Brushes.Black, xx, yy)
                     End If
                 Next
 
                 For i = 1 To YPoints
-                    oG.DrawLine(New Pen(Color.LightPink), 0 + MarginX, i * Yaxis_scale, pictureMain.Width, i * Yaxis_scale)
+                    oG.DrawLine(Pens.LightPink, 0 + MarginX, i * Yaxis_scale, pictureMain.Width, i * Yaxis_scale)
                     xx = 0 + MarginX + 2
                     yy = i * Yaxis_scale
                     If displayYUnits Then
-                        oG.DrawString(Yscale_Max - (i * Yscale_units), New Font("Verdana", fontSize, FontStyle.Bold), New SolidBrush(Color.Black), xx, yy)
+                        oG.DrawString(Yscale_Max - (i * Yscale_units), New Font("Verdana", fontSize, FontStyle.Bold), Brushes.Black, xx, yy)
                     End If
                 Next
             End If

@@ -69,6 +69,13 @@ Public Class GraphSheetTests
             Next
         Next
         Assert.True(labelled)
+
+        ' From 1 to 5 the first line is labelled "2", as the second one is from 0 to 4.
+        Dim two = Pixels(bmp.Clone(New Rectangle(110, 140, 20, 20), bmp.PixelFormat))
+        sheet.Xscale_Min = 1 : sheet.Xscale_Max = 5
+        Assert.True(sheet.initializeGraphSheet())
+        bmp = Shown()
+        Assert.Equal(two, Pixels(bmp.Clone(New Rectangle(65, 140, 20, 20), bmp.PixelFormat)))
     End Sub
 
     <Fact>
@@ -90,6 +97,15 @@ Public Class GraphSheetTests
         Assert.True(IsColor(bmp, 100, 100, Color.Blue))
         Assert.True(IsColor(bmp, 64, 98, Color.Blue))
         Assert.True(IsColor(bmp, 154, 98, Color.Blue))
+
+        ' From 1 to 5, (2, 3.5) maps to (65, 20) and (4, 3.5) to (155, 20).
+        sheet.clearPointsTable()
+        sheet.Xscale_Min = 1 : sheet.Xscale_Max = 5
+        sheet.initializeGraphSheet()
+        sheet.AddPoint(2, 3.5D)
+        sheet.AddPoint(4, 3.5D)
+        Assert.True(sheet.DrawGraph(GraphSheet.PlotType.LineGraph, Color.Blue))
+        Assert.True(IsColor(Shown(), 100, 20, Color.Blue))
     End Sub
 
     <Fact>
@@ -148,6 +164,12 @@ Public Class GraphSheetTests
         Next
         Assert.False(IsColor(bmp, 148, 40, Color.Red))
         Assert.False(IsColor(bmp, 161, 40, Color.Red))
+
+        ' From 1 to 5, (4, 1) maps to (155, 120).
+        sheet.Xscale_Min = 1 : sheet.Xscale_Max = 5
+        sheet.initializeGraphSheet()
+        Assert.True(sheet.DrawPoint(4, 1, Color.Red, 10))
+        Assert.True(IsColor(Shown(), 155, 120, Color.Red))
     End Sub
 
     Private Shared Function Pixels(ByVal bmp As Bitmap) As Integer()
