@@ -57,7 +57,7 @@ Public Class GraphSheet
         Points(UBound(Points)).X = ((x - Xscale_Min) / Xscale_units * Xaxis_scale) + MarginX
         ' Y is measured down from Yscale_Max, so y = Yscale_Max maps to the top edge and larger
         ' values sit higher.
-        Points(UBound(Points)).Y = (CDbl(Yscale_Max - y) / Yscale_units) * CDbl(Yaxis_scale)
+        Points(UBound(Points)).Y = (Yscale_Max - y) / Yscale_units * Yaxis_scale
 
     End Sub
 
@@ -73,7 +73,7 @@ Public Class GraphSheet
             End If
             Dim xx As Single, yy As Single
             xx = ((x - Xscale_Min) / Xscale_units * Xaxis_scale) + MarginX
-            yy = (CDbl(Yscale_Max - y) / Yscale_units) * CDbl(Yaxis_scale)
+            yy = (Yscale_Max - y) / Yscale_units * Yaxis_scale
             xx = xx - pointSize / 2
             yy = yy - pointSize / 2
             oSolidBrush.Color = color
