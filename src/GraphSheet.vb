@@ -90,7 +90,6 @@ Public Class GraphSheet
             If Not bInitializedSheet Then
                 initializeGraphSheet()
             End If
-            Dim xx As Single, yy As Single
             oPen.Color = color : oSolidBrush.Color = color
             If PlotType = PlotType.Curve Then
                 ' Points is Nothing until AddPoint has run; the resulting exception is caught and
@@ -102,11 +101,7 @@ Public Class GraphSheet
 
             If bMarkPoints Then
                 For Each pt As PointF In Points
-                    xx = pt.X
-                    yy = pt.Y
-                    xx = xx - 2
-                    yy = yy - 2
-                    oG.FillEllipse(oSolidBrush, xx, yy, 4, 4)
+                    oG.FillEllipse(oSolidBrush, pt.X - 2, pt.Y - 2, 4, 4)
                 Next
             End If
 
